@@ -24,12 +24,14 @@ Public Class frm_Main
         If Not PF_LoginNameGet() Then
             Call GS_OkOnlyCriticalMSG("StartLogin.iniの設定を読み込めませんでした。" & vbCrLf & "ツールを終了します。")
             Call PS_End()
+            Exit Sub
         End If
 
         '接続と共通情報のセット
         If Not PF_Connect() Then
             Call GS_OkOnlyCriticalMSG("SQLServerに接続できませんでした。" & vbCrLf & "ツールを終了します。")
             Call PS_End()
+            Exit Sub
         End If
         Call PS_ShopItem_Set()
 
@@ -37,6 +39,7 @@ Public Class frm_Main
         If Not PF_Cmbbox_ShopDataSet() Then
             Call GS_OkOnlyCriticalMSG("店舗マスタの情報が取得できませんでした。" & vbCrLf & "ツールを終了します。")
             Call PS_End()
+            Exit Sub
         End If
         P_blnConnectFlg = True
         Me.Btn_Run.Enabled = True
