@@ -37,6 +37,8 @@ CREATE USER '$login'@'localhost' IDENTIFIED BY '${login}0123';
 GRANT ALL PRIVILEGES ON DMC.* TO '$login'@'localhost';
 SQL
     mariadb --no-defaults --socket="$sock" -uroot DMC <"$here/db/schema.sql"
+    # As on SQL Server, a login without a name or password is refused: root gets a password nobody knows.
+    mariadb --no-defaults --socket="$sock" -uroot -e "ALTER USER root@localhost IDENTIFIED BY '$(od -An -N16 -tx1 /dev/urandom | tr -d ' \n')'"
   fi
 fi
 
