@@ -57,13 +57,8 @@ Public Class JobTests
 
     <Fact>
     Public Sub LockedElsewhere_StopsAtThatCustomerAndNamesThePc()
-        Exec("INSERT INTO TblRockInfo VALUES (1, 1, ?, 2, '000002', '', 101, 12, ?, 'x', '', 0, 0)", clsRockInfo.ProcType.MemoRenzoku, "OTHER-PC")
-        Dim f = OpenMain()
-        AddClient(f, "1")
-        AddClient(f, "2")
-        AddClient(f, "3")
-        Ctl(Of ComboBox)(f, "cmb_ShopSelect").SelectedIndex = 1
-        Ctl(Of Button)(f, "Btn_Run").PerformClick()
+        Exec("INSERT INTO TblRockInfo VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)", 1, 1, clsRockInfo.ProcType.MemoRenzoku, 2, "000002", "", 101, 12, "OTHER-PC", "x", "", 0, 0)
+        Dim f = MoveFirstThreeTo002()
         Assert.Equal("ＰＣ名[ OTHER-PC ]" & vbLf & "機能名[連続メモ登録]を修正中です。" & vbLf & "処理が完了していない顧客のみ表示します。", Texts.Last())
         Assert.Equal({2}, Shops(1))
         Assert.Equal({1}, Shops(2))
@@ -78,12 +73,7 @@ Public Class JobTests
         Exec("CREATE TABLE TblZzFail (ClientID INT NOT NULL, ShopID INT NOT NULL, CHECK (ClientID <> 2 OR ShopID = 1))")
         Try
             Exec("INSERT INTO TblZzFail SELECT ClientID, ShopID FROM TblClient")
-            Dim f = OpenMain()
-            AddClient(f, "1")
-            AddClient(f, "2")
-            AddClient(f, "3")
-            Ctl(Of ComboBox)(f, "cmb_ShopSelect").SelectedIndex = 1
-            Ctl(Of Button)(f, "Btn_Run").PerformClick()
+            Dim f = MoveFirstThreeTo002()
             Assert.Contains("顧客コード【 000002 】のデータを元に戻しました。", Texts.Last())
             Assert.Equal({2}, Shops(1))
             Assert.Equal({1}, Shops(2))
@@ -94,6 +84,17 @@ Public Class JobTests
             Exec("DROP TABLE TblZzFail")
         End Try
     End Sub
+
+    ''' <summary>Lists customers 000001 to 000003 and moves them to shop 002 with 更新.</summary>
+    Private Function MoveFirstThreeTo002() As frm_Main
+        Dim f = OpenMain()
+        For Each code In {"1", "2", "3"}
+            AddClient(f, code)
+        Next
+        Ctl(Of ComboBox)(f, "cmb_ShopSelect").SelectedIndex = 1
+        Ctl(Of Button)(f, "Btn_Run").PerformClick()
+        Return f
+    End Function
 
     <Fact>
     Public Sub Help_ShowsTheUsage()

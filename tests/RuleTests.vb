@@ -54,7 +54,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub ClientCode_HundredRowsDisableInput()
-        Exec("INSERT INTO TblClient (ClientID, HanbaitenID, ShopID, ClientCD, ClientName) WITH RECURSIVE n(i) AS (SELECT ? UNION ALL SELECT i + 1 FROM n WHERE i < ?) SELECT i, 1, 1, LPAD(i, 6, '0'), 'x' FROM n", 101, 200)
+        Exec("INSERT INTO TblClient (ClientID, HanbaitenID, ShopID, ClientCD, ClientName) WITH RECURSIVE n(i) AS (SELECT ? UNION ALL SELECT i + 1 FROM n WHERE i < ?) SELECT i, ?, ?, LPAD(i, 6, '0'), ? FROM n", 101, 200, 1, 1, "x")
         Dim f = OpenMain()
         For code = 101 To 200
             AddClient(f, CStr(code))
@@ -89,12 +89,9 @@ Public Class RuleTests
     <Fact>
     Public Sub RockInfo_OwnLockOtherPcLockAndUnlock()
         Dim rock As New clsRockInfo
-        Dim info As clsRockInfo.RockInfo
-        info.intShopID = 1
-        info.enmProcTypeID = clsRockInfo.ProcType.Daityo
-        info.intClientID = 1
+        Dim info As New clsRockInfo.RockInfo With {.intShopID = 1, .enmProcTypeID = clsRockInfo.ProcType.Daityo, .intClientID = 1}
         Dim found As Boolean
-        Dim held As clsRockInfo.RockInfo
+        Dim held As New clsRockInfo.RockInfo
 
         gstrPCName = "PC-A"
         Assert.True(rock.SetRockInfo(info))
