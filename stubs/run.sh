@@ -18,8 +18,7 @@ mkdir -p "$data"
 if ! mariadb-admin --no-defaults --socket="$sock" -uroot ping >/dev/null 2>&1; then
   fresh=0
   if [ ! -d "$data/db/mysql" ]; then
-    mariadb-install-db --no-defaults --datadir="$data/db" --user="$(id -un)" \
-      --auth-root-authentication-method=socket >"$data/install.log" 2>&1
+    mariadb-install-db --no-defaults --datadir="$data/db" --user="$(id -un)" >"$data/install.log" 2>&1
     fresh=1
   fi
   mariadbd --no-defaults --datadir="$data/db" --socket="$sock" --skip-networking \

@@ -61,7 +61,10 @@ Public MustInherit Class UiTest
     ''' <summary>The distinct shop IDs that a customer has across every Tbl table with ClientID and a shop column.</summary>
     Protected Function Shops(clientId As Integer) As List(Of Integer)
         Dim parts As New List(Of String)
-        Using cmd As New OdbcCommand("SELECT TABLE_NAME, COLUMN_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND COLUMN_NAME IN ('ShopID','Shop_ID') AND TABLE_NAME IN (SELECT TABLE_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND COLUMN_NAME = 'ClientID')", Conn)
+        Using cmd As New OdbcCommand("SELECT TABLE_NAME, COLUMN_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND COLUMN_NAME IN (?, ?) AND TABLE_NAME IN (SELECT TABLE_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND COLUMN_NAME = ?)", Conn)
+            cmd.Parameters.AddWithValue("shop", "ShopID")
+            cmd.Parameters.AddWithValue("shop_", "Shop_ID")
+            cmd.Parameters.AddWithValue("client", "ClientID")
             Using rd = cmd.ExecuteReader()
                 While rd.Read()
                     parts.Add("SELECT " & rd.GetString(1) & " FROM " & rd.GetString(0) & " WHERE ClientID = ?")
