@@ -46,7 +46,7 @@ static char *section_of(char *line)
 unsigned int GetPrivateProfileString(const char *app, const char *key, const char *def,
                                      char *ret, unsigned int size, const char *file)
 {
-    char path[4096], line[4096], *name, *eq;
+    char path[4096], line[4096], copy[4096], *name, *eq;
     const char *value = def ? def : "";
     int in_section = 0;
     size_t n;
@@ -56,7 +56,7 @@ unsigned int GetPrivateProfileString(const char *app, const char *key, const cha
     map_path(file, path, sizeof path);
     if ((f = fopen(path, "r")) != NULL) {
         while (fgets(line, sizeof line, f)) {
-            if ((name = section_of(strcpy(path, line))) != NULL) {
+            if ((name = section_of(strcpy(copy, line))) != NULL) {
                 in_section = strcasecmp(name, app) == 0;
             } else if (in_section && (eq = strchr(line, '=')) != NULL) {
                 *eq = '\0';
