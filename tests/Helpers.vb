@@ -40,31 +40,34 @@ Public MustInherit Class UiTest
         Next
     End Sub
 
+    Private Function Command(sql As String, values() As Object) As OdbcCommand
+        Dim cmd As New OdbcCommand(sql, Conn)
+        For Each v In values
+            cmd.Parameters.AddWithValue("p", v)
+        Next
+        Return cmd
+    End Function
+
     Protected Sub Exec(sql As String, ParamArray values() As Object)
-        Using cmd As New OdbcCommand(sql, Conn)
-            For Each v In values
-                cmd.Parameters.AddWithValue("p", v)
-            Next
+        Using cmd = Command(sql, values)
             cmd.ExecuteNonQuery()
         End Using
     End Sub
 
     Protected Function Scalar(sql As String, ParamArray values() As Object) As Object
-        Using cmd As New OdbcCommand(sql, Conn)
-            For Each v In values
-                cmd.Parameters.AddWithValue("p", v)
-            Next
+        Using cmd = Command(sql, values)
             Return cmd.ExecuteScalar()
         End Using
+    End Function
+
+    Protected Function LockCount() As Long
+        Return CLng(Scalar("SELECT COUNT(*) FROM TblRockInfo"))
     End Function
 
     ''' <summary>The distinct shop IDs that a customer has across every Tbl table with ClientID and a shop column.</summary>
     Protected Function Shops(clientId As Integer) As List(Of Integer)
         Dim parts As New List(Of String)
-        Using cmd As New OdbcCommand("SELECT TABLE_NAME, COLUMN_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND COLUMN_NAME IN (?, ?) AND TABLE_NAME IN (SELECT TABLE_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND COLUMN_NAME = ?)", Conn)
-            cmd.Parameters.AddWithValue("shop", "ShopID")
-            cmd.Parameters.AddWithValue("shop_", "Shop_ID")
-            cmd.Parameters.AddWithValue("client", "ClientID")
+        Using cmd = Command("SELECT TABLE_NAME, COLUMN_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND COLUMN_NAME IN (?, ?) AND TABLE_NAME IN (SELECT TABLE_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND COLUMN_NAME = ?)", {"ShopID", "Shop_ID", "ClientID"})
             Using rd = cmd.ExecuteReader()
                 While rd.Read()
                     parts.Add("SELECT " & rd.GetString(1) & " FROM " & rd.GetString(0) & " WHERE ClientID = ?")
@@ -72,10 +75,7 @@ Public MustInherit Class UiTest
             End Using
         End Using
         Dim result As New List(Of Integer)
-        Using cmd As New OdbcCommand(String.Join(" UNION ", parts), Conn)
-            For Each p In parts
-                cmd.Parameters.AddWithValue("id", clientId)
-            Next
+        Using cmd = Command(String.Join(" UNION ", parts), Enumerable.Repeat(Of Object)(clientId, parts.Count).ToArray())
             Using rd = cmd.ExecuteReader()
                 While rd.Read()
                     result.Add(rd.GetInt32(0))

@@ -52,7 +52,7 @@ Public Class JobTests
         Assert.Equal({3}, Shops(1))
         Assert.Equal({1}, Shops(2))
         Assert.Equal(0, grid.RowCount)
-        Assert.Equal(0L, CLng(Scalar("SELECT COUNT(*) FROM TblRockInfo")))
+        Assert.Equal(0L, LockCount())
     End Sub
 
     <Fact>
@@ -65,7 +65,7 @@ Public Class JobTests
         Assert.Equal({1}, Shops(3))
         Assert.Equal({"000002", "000003"}, Ctl(Of DataGridView)(f, "dgv_ListUpClient").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("col_ClientCD").Value)))
         Assert.Equal("2件", Ctl(Of Label)(f, "lbl_ClientCnt").Text)
-        Assert.Equal(1L, CLng(Scalar("SELECT COUNT(*) FROM TblRockInfo")))
+        Assert.Equal(1L, LockCount())
     End Sub
 
     <Fact>
@@ -78,7 +78,7 @@ Public Class JobTests
             Assert.Equal({2}, Shops(1))
             Assert.Equal({1}, Shops(2))
             Assert.Equal({1}, Shops(3))
-            Assert.Equal(0L, CLng(Scalar("SELECT COUNT(*) FROM TblRockInfo")))
+            Assert.Equal(0L, LockCount())
             Assert.Equal(2, Ctl(Of DataGridView)(f, "dgv_ListUpClient").RowCount)
         Finally
             Exec("DROP TABLE TblZzFail")

@@ -108,11 +108,11 @@ Public Class RuleTests
         Assert.Equal("PC-A", held.strPcName)
         Assert.Equal("台帳編集", rock.GetProcTypeName(held.enmProcTypeID))
         Assert.True(rock.DelRockInfo(info))
-        Assert.Equal(1L, CLng(Scalar("SELECT COUNT(*) FROM TblRockInfo")))
+        Assert.Equal(1L, LockCount())
 
         gstrPCName = "PC-A"
         Assert.True(rock.DelRockInfo(info))
-        Assert.Equal(0L, CLng(Scalar("SELECT COUNT(*) FROM TblRockInfo")))
+        Assert.Equal(0L, LockCount())
         Exec("UPDATE SysSettingData SET KakoSansyoFLG = ?", 1)
         Assert.Equal("過去参照", rock.GetProcTypeName(clsRockInfo.ProcType.SimebiUpdate))
         Assert.Empty(Texts)
