@@ -530,7 +530,7 @@ Public Class frm_Main
             End If
 
             'UP済み件数表示用処理
-            Me.lbl_CntUp.Text = CStr(intRowCnt + 1)
+            Me.lbl_CntUp.Text = CStr(CInt(Me.lbl_CntUp.Text) + 1)
             Me.Refresh()
 
             'ロック解除

@@ -40,17 +40,22 @@ Public Class JobTests
     <Fact>
     Public Sub Move_F9MovesTheTickedCustomersInEveryTable()
         Dim f = OpenMain()
-        AddClient(f, "1")
-        AddClient(f, "2")
+        For Each code In {"1", "2", "3"}
+            AddClient(f, code)
+        Next
         Dim grid = Ctl(Of DataGridView)(f, "dgv_ListUpClient")
-        ClickRow(grid, 1)
+        ClickRow(grid, 0)
+        Dim progress As New List(Of String)
+        AddHandler Ctl(Of Label)(f, "lbl_CntUp").TextChanged, Sub(s, e) progress.Add(CType(s, Label).Text)
         Ctl(Of ComboBox)(f, "cmb_ShopSelect").SelectedIndex = 2
         Raise(f, "OnKeyDown", New KeyEventArgs(Keys.F9))
-        Assert.Contains("対象者：1名", Texts(0))
+        Assert.Contains("対象者：2名", Texts(0))
         Assert.Contains("移動する店舗：003|南町店", Texts(0))
         Assert.Equal({"更新が完了しました。"}, Texts.Skip(1))
-        Assert.Equal({3}, Shops(1))
-        Assert.Equal({1}, Shops(2))
+        Assert.Equal({"1", "2", "0"}, progress)
+        Assert.Equal({1}, Shops(1))
+        Assert.Equal({3}, Shops(2))
+        Assert.Equal({3}, Shops(3))
         Assert.Equal(0, grid.RowCount)
         Assert.Equal(0L, LockCount())
     End Sub
