@@ -249,13 +249,14 @@ Public Class frm_Main
     End Sub
     ''' <summary>
     ''' This toggles the tick on the current row and colours every cell of it: pink when unticked,
-    ''' green when ticked. New rows start ticked but uncoloured.
+    ''' green when ticked. New rows start ticked but uncoloured. An empty list has no current row.
     ''' </summary>
     Private Sub PS_DgvControl()
         Dim intRowInx As Integer = 0
         Dim intColInx As Integer = 0
         Dim intRowCnt As Integer = 0
 
+        If Me.dgv_ListUpClient.CurrentCell Is Nothing Then Exit Sub
         intRowInx = Me.dgv_ListUpClient.CurrentCell.RowIndex
         intColInx = Me.dgv_ListUpClient.CurrentCell.ColumnIndex
         intRowCnt = 0

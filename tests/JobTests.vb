@@ -27,8 +27,9 @@ Public Class JobTests
     <Fact>
     Public Sub TickRow_ClickAndSpaceFlipTheTickAndColour()
         Dim f = OpenMain()
-        AddClient(f, "1")
         Dim grid = Ctl(Of DataGridView)(f, "dgv_ListUpClient")
+        Raise(grid, "OnKeyPress", New KeyPressEventArgs(" "c))
+        AddClient(f, "1")
         ClickRow(grid, 0)
         Assert.Equal(False, grid.Rows(0).Cells("col_OkFlg").Value)
         Assert.Equal(Color.LightPink, grid.Rows(0).Cells("col_ClientCD").Style.BackColor)
