@@ -233,7 +233,8 @@ Public Class clsRockInfo
             End If
 
             strSQL = "Select * From TblRockInfo "
-            strSQL &= "Where HanbaitenId = " & gintHanbaitenId & " "
+            ' Every type's conditions below go inside this group, so their ORs stay under the dealer.
+            strSQL &= "Where HanbaitenId = " & gintHanbaitenId & " And (1 = 1 "
 
             ' For SimebiUpdate, SeikyuReCalc, MKS_DataOutput, and for Baihai or Kyuhai with ShopID
             ' 0 or less, no further condition is added. Any lock of the dealer then conflicts,
@@ -533,6 +534,7 @@ Public Class clsRockInfo
                 strSQL &= "') AND (ProcType_ID = " & ProcType.ZnetMap & ")) "
 
             End If
+            strSQL &= ") "
 
             If clsDB.GF_DBOpen = False Then
                 Return False

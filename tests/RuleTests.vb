@@ -115,6 +115,14 @@ Public Class RuleTests
         Assert.Equal(0L, LockCount())
         Exec("UPDATE SysSettingData SET KakoSansyoFLG = ?", 1)
         Assert.Equal("過去参照", rock.GetProcTypeName(clsRockInfo.ProcType.SimebiUpdate))
+
+        Dim map As New clsRockInfo.RockInfo With {.enmProcTypeID = clsRockInfo.ProcType.ZnetMap}
+        Exec("INSERT INTO TblRockInfo VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)", 2, 9, clsRockInfo.ProcType.Baihai, 0, "", "", 0, 0, "PC-C", "x", "", 0, 0)
+        Assert.True(rock.GetRockInfo(map, held))
+        Assert.Equal(clsRockInfo.ProcType.None, held.enmProcTypeID)
+        Exec("UPDATE TblRockInfo SET HanbaitenId = ?", 1)
+        Assert.True(rock.GetRockInfo(map, held))
+        Assert.Equal(clsRockInfo.ProcType.Baihai, held.enmProcTypeID)
         Assert.Empty(Texts)
     End Sub
 
