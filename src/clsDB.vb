@@ -787,7 +787,8 @@ Public Class clsDB
     ''' <summary>
     ''' Writes intMstID as the counter for in_TableName and the current outlet, updating the
     ''' existing row or inserting one. The value replaces the stored count rather than adding to it,
-    ''' so saving a smaller number makes later numbers repeat. Uses the long timeout.
+    ''' so saving a smaller number makes later numbers repeat. Uses the long timeout. Returns
+    ''' intMstID once written, -1 on failure.
     ''' </summary>
     Public Function GF_TranGetMstID_Save(ByVal in_TableName As String, _
                                     ByVal in_clsDB As clsDB, _
@@ -861,6 +862,8 @@ Public Class clsDB
             End If
 
             in_clsDB.GS_DRClose(drMstNumberManagemen)
+
+            GF_TranGetMstID_Save = intMstID
 
         Catch ex As Exception
 
