@@ -39,8 +39,9 @@ Public Class MyList
 
     Public Property ItemValue() As Integer
         Get
-            ' Stored as text. CInt throws on an empty or non-numeric string, such as the one left
-            ' by the parameterless constructor or the optional argument's default.
+            ' Stored as text. The empty string left by the parameterless constructor or the optional
+            ' argument's default reads 0, as ItemData does; CInt throws on other non-numeric text.
+            If Me.str_ValueOption = "" Then Return 0
             Return CInt(Me.str_ValueOption)
         End Get
         Set(ByVal value As Integer)
