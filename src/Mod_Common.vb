@@ -48,11 +48,11 @@ Public Module Mod_Common
     End Function
 
     '　SQLログイン．定数
-    Public Declare Function OpenProcess Lib "kernel32" (ByVal dwDesiredAccess As Long, ByVal bInheritHandle As Long, ByVal dwProcessId As Long) As Long
-    Public Declare Function WaitForSingleObject Lib "kernel32" (ByVal hHandle As Long, ByVal dwMilliseconds As Long) As Long
-    Public Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Long) As Long
-    Public Declare Function GetExitCodeProcess Lib "kernel32" (ByVal hProcess As Long, ByVal lpExitCode As Long) As Long
-    Public Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Long)
+    Public Declare Function OpenProcess Lib "kernel32" (ByVal dwDesiredAccess As Integer, ByVal bInheritHandle As Integer, ByVal dwProcessId As Integer) As IntPtr
+    Public Declare Function WaitForSingleObject Lib "kernel32" (ByVal hHandle As IntPtr, ByVal dwMilliseconds As Integer) As Integer
+    Public Declare Function CloseHandle Lib "kernel32" (ByVal hObject As IntPtr) As Integer
+    Public Declare Function GetExitCodeProcess Lib "kernel32" (ByVal hProcess As IntPtr, ByRef lpExitCode As Integer) As Integer
+    Public Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
 
     '　Open File Dialog
     Public Enum FileExtension As Integer
@@ -534,9 +534,11 @@ Public Module Mod_Common
         ofd.Filter = ReturnPath
 
         ofd.ShowDialog()
+        ReturnPath = ofd.FileName
+        ofd.Dispose()
 
         ' Cancelling the dialog returns "".
-        Return ofd.FileName
+        Return ReturnPath
 
     End Function
 
