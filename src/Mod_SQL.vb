@@ -32,7 +32,7 @@ Public Module Mod_SQL
 
 			If objDB.GF_DBOpen Then
 
-				If objDB.GF_DBReader(strSQL, objRecAdo, CType(-1, CommandBehavior)) Then
+				If objDB.GF_DBReader(strSQL, objRecAdo) Then
 
 					While objRecAdo.Read
 
@@ -95,7 +95,7 @@ Public Module Mod_SQL
 
             If objDB.GF_DBOpen Then
 
-                If objDB.GF_DBReader(strSQL, objRecAdo, CType(-1, CommandBehavior)) Then
+                If objDB.GF_DBReader(strSQL, objRecAdo) Then
 
                     While objRecAdo.Read
 
@@ -147,7 +147,7 @@ Public Module Mod_SQL
 
         Try
             If objDB.GF_DBOpen Then
-                If objDB.GF_DBReader(strSQL, objRecAdo, CType(-1, CommandBehavior)) Then
+                If objDB.GF_DBReader(strSQL, objRecAdo) Then
                     While objRecAdo.Read
                         out_strShopName = GS_NullToIIf(objRecAdo.Item("Shop_Name"), Nothing)
                         If out_strShopName = "" Then Exit While
@@ -189,7 +189,7 @@ Public Module Mod_SQL
 
         Try
             If objDB.GF_DBOpen Then
-                If objDB.GF_DBReader(strSQL, objRecAdo, CType(-1, CommandBehavior)) Then
+                If objDB.GF_DBReader(strSQL, objRecAdo) Then
                     While objRecAdo.Read
                         out_strBackUpPass = GS_NullToIIf(objRecAdo.Item("Shop_BackUpOutputDrive"), Nothing)
                         If out_strBackUpPass = "" Then Exit While
@@ -232,7 +232,7 @@ Public Module Mod_SQL
 
         Try
             If objDB.GF_DBOpen Then
-                If objDB.GF_DBReader(strSQL, objRecAdo, CType(-1, CommandBehavior)) Then
+                If objDB.GF_DBReader(strSQL, objRecAdo) Then
                     While objRecAdo.Read
                         out_strBackUpSedai = GS_NullToIIf(objRecAdo.Item("Shop_BackUpGene"), Nothing)
                         If out_strBackUpSedai = "" Then Exit While
@@ -275,7 +275,7 @@ Public Module Mod_SQL
 
         Try
             If objDB.GF_DBOpen Then
-                If objDB.GF_DBReader(strSQL, objRecAdo, CType(-1, CommandBehavior)) Then
+                If objDB.GF_DBReader(strSQL, objRecAdo) Then
                     While objRecAdo.Read
                         out_intValue = GS_NullToIIf(objRecAdo.Item("ManegementYM"), Nothing)
                         If out_intValue = "" Then Exit While
