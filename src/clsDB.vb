@@ -143,7 +143,7 @@ Public Class clsDB
     ' ======================================================================================
     Public Function GF_DBReader(ByVal in_strSQL As String, _
                                 ByRef SqlDataReader As System.Data.Odbc.OdbcDataReader, _
-                                Optional ByVal instance As System.Data.CommandBehavior = CType(-1, System.Data.CommandBehavior)) As Boolean
+                                Optional ByVal behavior As System.Data.CommandBehavior = -1) As Boolean
 
         ' A True result leaves the reader open after this method ends. It must be released with
         ' GS_DRClose before another command runs on this connection.
@@ -154,16 +154,16 @@ Public Class clsDB
             ' The behavior is chosen from the data source. With SequentialAccess on Access,
             ' columns have to be read in ordinal order and each only once.
             If gbln_DataSourse = True Then
-                instance = CommandBehavior.SequentialAccess '大きなブロブ(BLOB)があるときの大量取得に最適
+                behavior = CommandBehavior.SequentialAccess '大きなブロブ(BLOB)があるときの大量取得に最適
             Else
-                instance = CommandBehavior.Default
+                behavior = CommandBehavior.Default
             End If
 
             ' 返り値
             GF_DBReader = False
 
             ' 接続して実行する
-            SqlDataReader = DBComm.ExecuteReader(instance)
+            SqlDataReader = DBComm.ExecuteReader(behavior)
 
             GF_DBReader = True
 
@@ -445,7 +445,7 @@ Public Class clsDB
     ' ======================================================================================
     Public Function GF_TranDBReader(ByVal in_strSQL As String, _
                                     ByRef SqlDataReader As System.Data.Odbc.OdbcDataReader, _
-                                    Optional ByVal instance As System.Data.CommandBehavior = CType(-1, System.Data.CommandBehavior), _
+                                    Optional ByVal behavior As System.Data.CommandBehavior = -1, _
                                     Optional ByVal blnCheck As Boolean = False) As Boolean
 
         Dim DBComm As New System.Data.Odbc.OdbcCommand(in_strSQL, conn)
@@ -453,9 +453,9 @@ Public Class clsDB
         Try
 
             If gbln_DataSourse = True Then
-                instance = CommandBehavior.SequentialAccess '大きなブロブ(BLOB)があるときの大量取得に最適
+                behavior = CommandBehavior.SequentialAccess '大きなブロブ(BLOB)があるときの大量取得に最適
             Else
-                instance = CommandBehavior.Default
+                behavior = CommandBehavior.Default
             End If
 
             ' 返り値
@@ -472,7 +472,7 @@ Public Class clsDB
             End If
 
             ' 接続して実行する
-            SqlDataReader = DBComm.ExecuteReader(instance)
+            SqlDataReader = DBComm.ExecuteReader(behavior)
 
             GF_TranDBReader = True
 
