@@ -123,22 +123,22 @@ Public Class clsRockInfo
                 ' differently, duplicate checks and deletes stop matching the inserted row.
                 If Info.intClientID > 0 Then
                     '配達IDを取得する
-                    Dim intArrayDeliveryID As Integer = 0
-                    If PF_GetDeliveryInfo(Info.intClientID, intArrayDeliveryID) = False Then
+                    Dim intDeliveryID As Integer = 0
+                    If PF_GetDeliveryInfo(Info.intClientID, intDeliveryID) = False Then
                         Return False
                     End If
 
                     wFld &= ",DeliveryId"
-                    wVal &= "," & intArrayDeliveryID & ""
+                    wVal &= "," & intDeliveryID & ""
 
                     '集金IDを取得する
-                    Dim intArrayCollectID As Integer = 0
-                    If PF_GetCollectInfo(Info.intClientID, intArrayCollectID) = False Then
+                    Dim intCollectID As Integer = 0
+                    If PF_GetCollectInfo(Info.intClientID, intCollectID) = False Then
                         Return False
                     End If
 
                     wFld &= ",CollectId"
-                    wVal &= "," & intArrayCollectID & ""
+                    wVal &= "," & intCollectID & ""
                 Else
                     wFld &= ",DeliveryId"
                     wVal &= "," & Info.intDeliveryID & ""
@@ -493,12 +493,12 @@ Public Class clsRockInfo
                 ' This branch derives course IDs from Info.intClientID. A client with no
                 ' TblClientDelivery row, or no live TblClient row, makes the whole check return
                 ' False.
-                Dim intArrayDeliveryID As Integer = 0
-                If PF_GetDeliveryInfo(Info.intClientID, intArrayDeliveryID) = False Then
+                Dim intDeliveryID As Integer = 0
+                If PF_GetDeliveryInfo(Info.intClientID, intDeliveryID) = False Then
                     Return False
                 End If
 
-                strSQL &= "OR ((DeliveryID = " & intArrayDeliveryID
+                strSQL &= "OR ((DeliveryID = " & intDeliveryID
                 strSQL &= " ) AND (ShopID = " & Info.intShopID
                 strSQL &= ")  AND (PCNAME <> '" & Environment.MachineName
                 strSQL &= "') AND (ProcType_ID In ("
@@ -516,12 +516,12 @@ Public Class clsRockInfo
                 strSQL &= " AND ClientID = " & Info.intClientID
                 strSQL &= " AND PCNAME <> '" & Environment.MachineName & "') "
 
-                Dim intArrayCollectID As Integer = 0
-                If PF_GetCollectInfo(Info.intClientID, intArrayCollectID) = False Then
+                Dim intCollectID As Integer = 0
+                If PF_GetCollectInfo(Info.intClientID, intCollectID) = False Then
                     Return False
                 End If
 
-                strSQL &= "OR ((CollectID = " & intArrayCollectID
+                strSQL &= "OR ((CollectID = " & intCollectID
                 strSQL &= " ) AND (ShopID = " & Info.intShopID
                 strSQL &= ")  AND (PCNAME <> '" & Environment.MachineName
                 strSQL &= "') AND (ProcType_ID In ("
@@ -529,7 +529,7 @@ Public Class clsRockInfo
                 strSQL &= ProcType.SyukinCourseChange_For & "))) "
 
                 ' A map screen on another PC blocks on this client's delivery course in any shop.
-                strSQL &= "OR ((DeliveryID = " & intArrayDeliveryID
+                strSQL &= "OR ((DeliveryID = " & intDeliveryID
                 strSQL &= " ) AND (PCNAME <> '" & Environment.MachineName
                 strSQL &= "') AND (ProcType_ID = " & ProcType.ZnetMap & ")) "
 
