@@ -67,7 +67,7 @@ Public Class frm_Main
 
         ' LoginNameからユーザー名とパスワードを作成
         gstr_UserName = strLoginName
-        gstr_Pass = strLoginName & "0123"
+        gstr_Pass = strLoginName & SET_PASS
 
         Return True
     End Function
@@ -179,7 +179,7 @@ Public Class frm_Main
     End Function
 
     '顧客コードのテキストボックス KeyScross
-    Private Sub PS_txt_ClientCD_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_ClientCD.KeyPress
+    Private Sub PS_txt_ClientCD_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_ClientCD.KeyPress
         If e.KeyChar = Chr(Keys.Enter) Then
             Call Me.btn_ClientSet.Focus()
         End If
