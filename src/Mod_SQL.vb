@@ -255,15 +255,15 @@ Public Module Mod_SQL
     End Function
 
     ''' <summary>
-    ''' Despite its name, out_intValue is a String and receives the year-month as text.
+    ''' out_strValue receives the year-month as text.
     ''' </summary>
-    Public Function GF_ManegementYM_Value(ByRef out_intValue As String) As Boolean
+    Public Function GF_ManegementYM_Value(ByRef out_strValue As String) As Boolean
         Dim strSQL As String = "" ' SQL文
         Dim objDB As New clsDB    ' DBクラス
         Dim objRecAdo As Odbc.OdbcDataReader = Nothing ' レコード取得用
         '返り値
         GF_ManegementYM_Value = False
-        out_intValue = Nothing
+        out_strValue = Nothing
 
         ' If rows hold several ManegementYM values, only the first one read is returned, and no
         ' ORDER BY fixes which one that is.
@@ -277,8 +277,8 @@ Public Module Mod_SQL
             If objDB.GF_DBOpen Then
                 If objDB.GF_DBReader(strSQL, objRecAdo) Then
                     While objRecAdo.Read
-                        out_intValue = GS_NullToIIf(objRecAdo.Item("ManegementYM"), Nothing)
-                        If out_intValue = "" Then Exit While
+                        out_strValue = GS_NullToIIf(objRecAdo.Item("ManegementYM"), Nothing)
+                        If out_strValue = "" Then Exit While
                         GF_ManegementYM_Value = True
                         Exit While
                     End While
